@@ -581,7 +581,7 @@ Public Class frmGotAMissile
 
     Private Sub mnuContents_Click(sender As Object, e As EventArgs) Handles mnuContents.Click
 
-        Process.Start("GotAMissile User Manual.pdf")
+        Process.Start("xdg-open", """GotAMissile User Manual.pdf""")
 
     End Sub
 
@@ -861,5 +861,34 @@ Public Class frmGotAMissile
             DisplayException("GotAMissile", ex)
             Throw
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the TCP API server (port 9150) on a background thread, so it ends with the window.
+    ''' </summary>
+    Sub Start_Threads()
+        evntAPI1 = New API1ServerClass
+        API1MainThread = New Threading.Thread(AddressOf evntAPI1.Main)
+        API1MainThread.IsBackground = True
+        API1MainThread.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Finds the faces in the next frame, keeps the centre of each (as many as tfcFaceCoordinate holds)
+    ''' and counts them, and shows the frame with every face boxed.
+    ''' </summary>
+    Sub subDetectFace(ByRef intFaceCount As Integer)
+        Dim frame As Mat = cap.QueryFrame()
+
+        For Each rectFace As Rectangle In frame.DetectHaarCascade(haar)
+            If intFaceCount <= UBound(tfcFaceCoordinate) Then
+                tfcFaceCoordinate(intFaceCount).X = rectFace.X + rectFace.Width \ 2
+                tfcFaceCoordinate(intFaceCount).Y = rectFace.Y + rectFace.Height \ 2
+                intFaceCount += 1
+            End If
+            frame.Draw(rectFace, Color.Red, 2)
+        Next rectFace
+
+        pictureBox1.Image = frame.Bitmap
     End Sub
 End Class

@@ -50,7 +50,7 @@ Module modAPICommands
 
             strAPIMessage = "OK"
 
-        ElseIf strMessage(0) = "get" And strMessage(1) = "face" Then
+        ElseIf strMessage(0) = "get" AndAlso strMessage(1) = "face" Then
 
             'Video_Tracking
             strAPIMessage = ""                                  ' Return face track coordinate (or not)

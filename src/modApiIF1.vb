@@ -221,7 +221,6 @@ Module modApiIF1
                         evntCommandDone.WaitOne()
 
                         evntAPIAllDone.Set()
-                        evntAPIAllDone.Reset()
 
                         evntCommandDone.Reset()
 

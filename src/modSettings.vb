@@ -21,6 +21,7 @@ Public Module modSettings
         ourInstance.xml_intHorizontalResolution = intHorizontalResolution
         ourInstance.xml_intVerticalResolution = intVerticalResolution
         ourInstance.xml_intCameraFOV = intCameraFOV
+        ourInstance.xml_strLauncherDevice = strLauncherDevice
         ' Each value copied above becomes an XML element named after its property, so renaming a
         ' property changes the file format.
         ourSettings = ourInstance
@@ -51,6 +52,7 @@ Public Module modSettings
         intHorizontalResolution = i.xml_intHorizontalResolution
         intVerticalResolution = i.xml_intVerticalResolution
         intCameraFOV = i.xml_intCameraFOV
+        strLauncherDevice = i.xml_strLauncherDevice
     End Sub
     Public Class LauncherSettings
 
@@ -64,6 +66,7 @@ Public Module modSettings
         Public Property xml_intHorizontalResolution() As Integer
         Public Property xml_intVerticalResolution() As Integer
         Public Property xml_intCameraFOV() As Integer
+        Public Property xml_strLauncherDevice() As String
 
         ''' <summary>
         ''' XmlSerializer needs this public parameterless constructor to create the object when

@@ -1,0 +1,74 @@
+' Stand-in for Emgu CV's capture and face detection. A capture opens one of the pictures that
+' DirectShowLib lists and hands out a fresh copy of it as each frame; detection hands on to
+' OpenCvSharp's CascadeClassifier.
+Namespace Emgu.CV
+
+    Namespace CvEnum
+        Public Enum CAP_PROP
+            CV_CAP_PROP_FRAME_WIDTH = 3
+            CV_CAP_PROP_FRAME_HEIGHT = 4
+        End Enum
+    End Namespace
+
+    Public Class Capture
+        Private ReadOnly strPicture As String
+
+        ''' <summary>No device: its frame width is 0.</summary>
+        Public Sub New()
+        End Sub
+
+        Public Sub New(index As Integer)
+            Dim devices = DirectShowLib.DsDevice.GetDevicesOfCat(DirectShowLib.FilterCategory.VideoInputDevice)
+            If index >= 0 AndAlso index < devices.Length Then strPicture = devices(index).Path
+        End Sub
+
+        Public Function GetCaptureProperty(prop As CvEnum.CAP_PROP) As Double
+            If strPicture Is Nothing Then Return 0
+            Using picture As New Bitmap(strPicture)
+                Return If(prop = CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH, picture.Width, picture.Height)
+            End Using
+        End Function
+
+        Public Function QueryFrame() As Mat
+            If strPicture Is Nothing Then Return Nothing
+            Using picture As New Bitmap(strPicture)
+                Return New Mat(New Bitmap(picture))
+            End Using
+        End Function
+    End Class
+
+    Public Class HaarCascade
+        Friend ReadOnly Classifier As OpenCvSharp.CascadeClassifier
+
+        Public Sub New(fileName As String)
+            If Not File.Exists(fileName) Then Throw New FileNotFoundException("No cascade", fileName)
+            Classifier = New OpenCvSharp.CascadeClassifier(fileName)
+        End Sub
+    End Class
+
+    ''' <summary>One frame.</summary>
+    Public Class Mat
+        Public ReadOnly Property Bitmap As Bitmap
+
+        Friend Sub New(frame As Bitmap)
+            Bitmap = frame
+        End Sub
+
+        Public Function DetectHaarCascade(haar As HaarCascade) As Rectangle()
+            Using stream As New MemoryStream()
+                Bitmap.Save(stream, Imaging.ImageFormat.Bmp)
+                Using gray = OpenCvSharp.Cv2.ImDecode(stream.ToArray(), OpenCvSharp.ImreadModes.Grayscale)
+                    Return haar.Classifier.DetectMultiScale(gray).
+                        Select(Function(r) New Rectangle(r.X, r.Y, r.Width, r.Height)).ToArray()
+                End Using
+            End Using
+        End Function
+
+        Public Sub Draw(rect As Rectangle, color As Color, thickness As Integer)
+            Using g = Graphics.FromImage(Bitmap), pen As New Pen(color, thickness)
+                g.DrawRectangle(pen, rect)
+            End Using
+        End Sub
+    End Class
+
+End Namespace

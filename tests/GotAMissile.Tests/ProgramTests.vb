@@ -57,8 +57,13 @@ Public Class ProgramTests
                 Assert.Equal("Video Resolution : 600 x 346", P.Form.mnuVidResolutionComboBox.Text)
                 SelectCamera(2)
                 Assert.Equal(400, intHorizontalResolution)
+                Dim cameras As String = Path.Combine(P.Folder, "cameras")
+                Directory.Move(cameras, cameras & ".away")    ' no pictures
                 SelectCamera(0)
-                Assert.Equal("[0, blank]", P.Form.ToolStripCamera.Text)
+                Directory.Move(cameras & ".away", cameras)
+                Assert.Equal("None", P.Form.ToolStripCamera.Text)
+                Assert.Equal("Select Video Source", P.Form.ToolStripStatusLabel2.Text)
+                Assert.True(ProgramFixture.WaitUntil(Function() P.Form.ToolStripCamera.Text = "[0, blank]"))
             End Sub)
     End Sub
 
@@ -356,7 +361,8 @@ Public Class ProgramTests
                 Assert.Contains("transmit stop", printed)
                 Assert.Contains("transmit play phrase 'Hello robot'", printed)
                 Assert.Contains("transmit move -30 degrees", printed)      ' half the 60 degree FOV
-                Assert.Equal({Fire}, P.Moves(mark))
+                Assert.Equal("OK >", ftnGotAMissileSlaveSendCommands("fire", 3000))
+                Assert.Equal({Fire, Fire}, P.Moves(mark))
             End Sub)
     End Sub
 

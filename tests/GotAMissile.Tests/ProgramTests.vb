@@ -216,8 +216,8 @@ Public Class ProgramTests
                 P.Form.mnuGotABotPassword.PerformClick()
                 GotABotDisconnect()
                 Assert.Equal("OK >", ftnGotABotSendCommands("transmit accepted", 3000))
+                Assert.True(ProgramFixture.WaitUntil(Function() P.GotABotPrinted().Contains("transmit accepted")))
                 Assert.DoesNotContain("transmit refused", P.GotABotPrinted())
-                Assert.Contains("transmit accepted", P.GotABotPrinted())
             End Sub)
     End Sub
 
@@ -356,11 +356,11 @@ Public Class ProgramTests
                 Finally
                     P.Form.mnuMaster.PerformClick()
                 End Try
+                Assert.True(ProgramFixture.WaitUntil(Function() P.GotABotPrinted().Contains("transmit move -30 degrees")))   ' half the 60 degree FOV, sent last
                 Dim printed As String = P.GotABotPrinted()
                 Assert.Contains("transmit move -360 degrees", printed)
                 Assert.Contains("transmit stop", printed)
                 Assert.Contains("transmit play phrase 'Hello robot'", printed)
-                Assert.Contains("transmit move -30 degrees", printed)      ' half the 60 degree FOV
                 Assert.Equal("OK >", ftnGotAMissileSlaveSendCommands("fire", 3000))
                 Assert.Equal({Fire, Fire}, P.Moves(mark))
             End Sub)

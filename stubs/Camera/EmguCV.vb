@@ -11,29 +11,29 @@ Namespace Emgu.CV
     End Namespace
 
     Public Class Capture
-        Private ReadOnly strPicture As String
+        Private ReadOnly picture As Bitmap
 
         ''' <summary>No device: its frame width is 0.</summary>
         Public Sub New()
         End Sub
 
+        ''' <summary>Reads the device's picture once, without keeping its file open.</summary>
         Public Sub New(index As Integer)
             Dim devices = DirectShowLib.DsDevice.GetDevicesOfCat(DirectShowLib.FilterCategory.VideoInputDevice)
-            If index >= 0 AndAlso index < devices.Length Then strPicture = devices(index).Path
+            If index < 0 OrElse index >= devices.Length Then Return
+            Using file As New Bitmap(devices(index).Path)
+                picture = New Bitmap(file)
+            End Using
         End Sub
 
         Public Function GetCaptureProperty(prop As CvEnum.CAP_PROP) As Double
-            If strPicture Is Nothing Then Return 0
-            Using picture As New Bitmap(strPicture)
-                Return If(prop = CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH, picture.Width, picture.Height)
-            End Using
+            If picture Is Nothing Then Return 0
+            Return If(prop = CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH, picture.Width, picture.Height)
         End Function
 
         Public Function QueryFrame() As Mat
-            If strPicture Is Nothing Then Return Nothing
-            Using picture As New Bitmap(strPicture)
-                Return New Mat(New Bitmap(picture))
-            End Using
+            If picture Is Nothing Then Return Nothing
+            Return New Mat(New Bitmap(picture))
         End Function
     End Class
 

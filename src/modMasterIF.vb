@@ -41,6 +41,13 @@ Module modMasterIF
         Try
             If Not strCommand.EndsWith(vbNewLine) Then strCommand &= vbNewLine
 
+            ' A kept connection that the peer has closed reads as ready with nothing to read: drop
+            ' it, so this command connects (and logs in) again.
+            If tcpPeer IsNot Nothing AndAlso tcpPeer.Client.Poll(0, SelectMode.SelectRead) AndAlso tcpPeer.Available = 0 Then
+                tcpPeer.Close()
+                tcpPeer = Nothing
+            End If
+
             If tcpPeer Is Nothing Then
                 tcpPeer = New TcpClient(ipPeer.AddressFamily)
                 Dim tskConnect As Threading.Tasks.Task = tcpPeer.ConnectAsync(ipPeer, intPort)

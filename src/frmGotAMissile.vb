@@ -570,7 +570,11 @@ Public Class frmGotAMissile
         Else
 
 
+            ' A command leaves the frame timer as it found it: turn and tilt switch it off, and
+            ' only a tick turns it on again.
+            Dim boolPrevState As Boolean = timerNextFrame.Enabled
             ApiParseAndRespond()
+            timerNextFrame.Enabled = boolPrevState
         End If
 
     End Sub

@@ -314,6 +314,7 @@ Public Class ProgramTests
                     Assert.Equal("OK >", P.Api(line))
                 Next
                 Assert.Equal({Fire, Right, Halt, Left, Halt, Up, Halt, Down, Halt}, P.Moves(mark))
+                Assert.True(P.Form.timerNextFrame.Enabled, "turn and tilt stopped the frames")
             End Sub)
     End Sub
 

@@ -520,6 +520,8 @@ Public Class frmGotAMissile
 
                 ToolStripStatusLabel2.Text = "Intruder"
 
+                intLaunchMissileStateMachineCounter = intLaunchMissileStateMachineCounter + 1
+
             ElseIf intLaunchMissileStateMachineCounter >= 150 Then
                 ReadAndWriteToDevice(2, 0)
                 byteLaunchControl = 0

@@ -467,6 +467,9 @@ Public Class ProgramTests
                 steps(1)
                 Assert.Equal({Fire}, P.Moves(mark))
                 Assert.Equal("Intruder", P.Form.ToolStripStatusLabel2.Text)
+                spoken = P.Spoken.Length
+                steps(27)     ' on through 16 to 38, where the intruder is challenged again
+                Assert.Contains("Halt!  Friend or Zombie?", P.Spoken.Substring(spoken))
 
                 intLaunchMissileStateMachineCounter = 0
                 mark = P.Mark()

@@ -107,6 +107,12 @@ Public Class frmGotAMissile
             intSelectedCaptureIndex = Val(mnuVidSelectComboBox.SelectedIndex)
             cap = New Capture(intSelectedCaptureIndex)
 
+            ' A size picked in the resolution menu is asked of the device before its size is read.
+            If mnuVidResolutionComboBox.SelectedIndex >= 0 Then
+                cap.SetCaptureProperty(CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH, intHorizontalResolution)
+                cap.SetCaptureProperty(CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_HEIGHT, intVerticalResolution)
+            End If
+
             ' A width of 0 is treated as no usable device.
             If cap.GetCaptureProperty(CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH) <> 0.0# Then
                 intHorizontalResolution = cap.GetCaptureProperty(CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH)

@@ -1,6 +1,6 @@
 ' Stand-in for Emgu CV's capture and face detection. A capture opens one of the pictures that
-' DirectShowLib lists and hands out a fresh copy of it as each frame; detection hands on to
-' OpenCvSharp's CascadeClassifier.
+' DirectShowLib lists and hands out a fresh copy of it as each frame, at the frame size last set;
+' detection hands on to OpenCvSharp's CascadeClassifier.
 Namespace Emgu.CV
 
     Namespace CvEnum
@@ -11,7 +11,7 @@ Namespace Emgu.CV
     End Namespace
 
     Public Class Capture
-        Private ReadOnly picture As Bitmap
+        Private picture As Bitmap
 
         ''' <summary>No device: its frame width is 0.</summary>
         Public Sub New()
@@ -29,6 +29,17 @@ Namespace Emgu.CV
         Public Function GetCaptureProperty(prop As CvEnum.CAP_PROP) As Double
             If picture Is Nothing Then Return 0
             Return If(prop = CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH, picture.Width, picture.Height)
+        End Function
+
+        ''' <summary>A new frame width or height: the picture is scaled to it.</summary>
+        Public Function SetCaptureProperty(prop As CvEnum.CAP_PROP, value As Double) As Boolean
+            If picture Is Nothing Then Return False
+            Dim size As New Size(picture.Width, picture.Height)
+            If prop = CvEnum.CAP_PROP.CV_CAP_PROP_FRAME_WIDTH Then size.Width = CInt(value) Else size.Height = CInt(value)
+            Dim old As Bitmap = picture
+            picture = New Bitmap(old, size)
+            old.Dispose()
+            Return True
         End Function
 
         Public Function QueryFrame() As Mat

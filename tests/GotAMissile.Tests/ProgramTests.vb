@@ -64,6 +64,10 @@ Public Class ProgramTests
                 Assert.Equal("None", P.Form.ToolStripCamera.Text)
                 Assert.Equal("Select Video Source", P.Form.ToolStripStatusLabel2.Text)
                 Assert.True(ProgramFixture.WaitUntil(Function() P.Form.ToolStripCamera.Text = "[0, blank]"))
+                P.Form.mnuVidResolutionComboBox.SelectedIndex = 0
+                Assert.Equal({320, 240}, {intHorizontalResolution, intVerticalResolution})   ' what the device now reports
+                P.Form.mnuVidResolutionComboBox.SelectedIndex = -1    ' the device's own size again
+                Assert.Equal(600, intHorizontalResolution)
             End Sub)
     End Sub
 

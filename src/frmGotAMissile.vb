@@ -105,6 +105,7 @@ Public Class frmGotAMissile
 
         Try
             intSelectedCaptureIndex = Val(mnuVidSelectComboBox.SelectedIndex)
+            cap.Dispose()
             cap = New Capture(intSelectedCaptureIndex)
 
             ' A size picked in the resolution menu is asked of the device before its size is read.
@@ -128,11 +129,13 @@ Public Class frmGotAMissile
 
                 ' The cascade is loaded only for a good capture, and frames are processed only
                 ' when boolGoodCapture is set.
+                haar?.Dispose()
                 haar = New HaarCascade("haarcascade_frontalface_alt2.xml")
 
                 boolGoodCapture = True
             Else
                 boolGoodCapture = False
+                cap.Dispose()
                 cap = New Capture
 
                 mnuVidSelectComboBox.Text = "Video Device : None"
@@ -145,6 +148,7 @@ Public Class frmGotAMissile
 
         Catch ex As Exception
             boolGoodCapture = False
+            cap.Dispose()
             cap = New Capture
 
             mnuVidSelectComboBox.Text = "Video Device : None"

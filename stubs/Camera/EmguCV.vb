@@ -11,6 +11,8 @@ Namespace Emgu.CV
     End Namespace
 
     Public Class Capture
+        Implements IDisposable
+
         Private picture As Bitmap
 
         ''' <summary>No device: its frame width is 0.</summary>
@@ -46,14 +48,24 @@ Namespace Emgu.CV
             If picture Is Nothing Then Return Nothing
             Return New Mat(New Bitmap(picture))
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            picture?.Dispose()
+        End Sub
     End Class
 
     Public Class HaarCascade
+        Implements IDisposable
+
         Friend ReadOnly Classifier As OpenCvSharp.CascadeClassifier
 
         Public Sub New(fileName As String)
             If Not File.Exists(fileName) Then Throw New FileNotFoundException("No cascade", fileName)
             Classifier = New OpenCvSharp.CascadeClassifier(fileName)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Classifier.Dispose()
         End Sub
     End Class
 

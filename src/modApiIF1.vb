@@ -182,7 +182,7 @@ Module modApiIF1
         Public Sub ReadCallback(ByVal ar As IAsyncResult)
 
             Dim content As String = String.Empty
-            Dim socketAPI1Worker As Socket
+            Dim socketAPI1Worker As Socket = Nothing
             Dim state As API1SocketClass
             Dim iBytesRead As Integer = 0
 
@@ -214,15 +214,18 @@ Module modApiIF1
                         'Send API command for processing
                         Connected = True
 
-                        APIToMainIF(content)
+                        ' One client's command and answer at a time pass through strAPIMessage.
+                        SyncLock evntCommandDone
+                            APIToMainIF(content)
 
-                        Send(socketAPI1Worker, strAPIMessage)
+                            Send(socketAPI1Worker, strAPIMessage)
 
-                        evntCommandDone.WaitOne()
+                            evntCommandDone.WaitOne()
 
-                        evntAPIAllDone.Set()
+                            evntAPIAllDone.Set()
 
-                        evntCommandDone.Reset()
+                            evntCommandDone.Reset()
+                        End SyncLock
 
                         Dim State2 As API1SocketClass = CType(ar.AsyncState, API1SocketClass)
 
@@ -237,10 +240,14 @@ Module modApiIF1
 
                     End If
 
+                Else
+                    ' The client has closed the connection.
+                    socketAPI1Worker.Close()
                 End If
 
             Catch ex As Exception
                 Connected = False
+                socketAPI1Worker?.Close()
                 Exit Sub
             End Try
 

@@ -88,16 +88,16 @@ Public Module modSettings
                        ByVal _xml_intCameraFOV As Integer)
             On Error Resume Next
 
-            sngTrackingSpeedFactor = xml_sngTrackingSpeedFactor
-            intVideoSource = xml_intVideoSource
-            boolAutoFire = xml_boolAutoFire
-            boolMute = xml_boolMute
-            Slave_IPAddress = Net.IPAddress.Parse(xml_Slave_IPAddress)
-            strPassword = xml_strPassword
-            boolMaster = xml_boolMaster
-            intHorizontalResolution = xml_intHorizontalResolution
-            intVerticalResolution = xml_intVerticalResolution
-            intCameraFOV = xml_intCameraFOV
+            xml_sngTrackingSpeedFactor = _xml_sngTrackingSpeedFactor
+            xml_intVideoSource = _xml_intVideoSource
+            xml_boolAutoFire = _xml_boolAutoFire
+            xml_boolMute = _xml_boolMute
+            xml_Slave_IPAddress = _xml_Slave_IPAddress
+            xml_strPassword = _xml_strPassword
+            xml_boolMaster = _xml_boolMaster
+            xml_intHorizontalResolution = _xml_intHorizontalResolution
+            xml_intVerticalResolution = _xml_intVerticalResolution
+            xml_intCameraFOV = _xml_intCameraFOV
 
         End Sub
         Public Sub SaveSettingsXml(ByVal path As String)

@@ -100,6 +100,7 @@ Public Class frmTrackingAdjustment
         'REM
         'REM***************************************************************************************************
 
+        sngTrackingSpeedFactor_Original = sngTrackingSpeedFactor
         Me.Visible = False
 
     End Sub

@@ -5,7 +5,8 @@ Imports System.Speech.Recognition.SrgsGrammar
 Module modSpeech
     Public Sub subTextToSpeech(ByVal strText As String)
         On Error Resume Next
-        Dim synthesizer As New SpeechSynthesizer()
+        ' One synthesizer, made on the first phrase, speaks them all.
+        Static synthesizer As New SpeechSynthesizer()
         ' Muting is read from the menu check mark, not from boolMute.
         If Not frmGotAMissile.mnuMute.Checked Then ' disable voice if MUTE selected 
             If boolMaster Then

@@ -824,10 +824,9 @@ Public Class frmGotAMissile
                 ' GotABot Master
 
                 Select Case e.KeyCode
-                    ' 39 and 37 are the Right and Left key codes.
-                    Case 39
+                    Case Keys.Right
                         ftnGotABotSendCommands(("transmit move " & -360 & " degrees" & vbCrLf).ToString(), 1500)
-                    Case 37
+                    Case Keys.Left
                         ftnGotABotSendCommands(("transmit move " & 360 & " degrees" & vbCrLf).ToString(), 1500)
                     Case Asc(" ")
                         ftnGotAMissileSlaveSendCommands("fire", 1000)
@@ -871,7 +870,7 @@ Public Class frmGotAMissile
     Public Sub WndProc1(ByRef m As Message)
         Try
             ' device change notification
-            If m.Msg = &H219 Then OnDeviceChange(m)
+            If m.Msg = DeviceManagement.WM_DEVICECHANGE Then OnDeviceChange(m)
             WndProc(m)
         Catch ex As Exception
             DisplayException("GotAMissile", ex)

@@ -31,7 +31,6 @@ Public Class frmGotAMissile
         timerNextFrame.Enabled = False
 
         ' Populate the Video Devices Menu
-        Dim lsKeyValuePairs As New List(Of KeyValuePair(Of Integer, String))
         Dim AllDevices As DirectShowLib.DsDevice() = DirectShowLib.DsDevice.GetDevicesOfCat(DirectShowLib.FilterCategory.VideoInputDevice)
 
         intCount = 0
@@ -104,7 +103,7 @@ Public Class frmGotAMissile
         boolGoodCapture = False
 
         Try
-            intSelectedCaptureIndex = Val(mnuVidSelectComboBox.SelectedIndex)
+            intSelectedCaptureIndex = mnuVidSelectComboBox.SelectedIndex
             cap.Dispose()
             cap = New Capture(intSelectedCaptureIndex)
 
@@ -139,7 +138,7 @@ Public Class frmGotAMissile
                 cap = New Capture
 
                 mnuVidSelectComboBox.Text = "Video Device : None"
-                mnuVidResolutionComboBox.Text = "Video Resolution : " + (intHorizontalResolution).ToString + " x " + (intVerticalResolution).ToString
+                mnuVidResolutionComboBox.Text = "Video Resolution : " + intHorizontalResolution.ToString + " x " + intVerticalResolution.ToString
                 ToolStripCamera.Text = "None"
 
                 ToolStripStatusLabel3.Text = intLaunchMissileStateMachineCounter.ToString
@@ -152,7 +151,7 @@ Public Class frmGotAMissile
             cap = New Capture
 
             mnuVidSelectComboBox.Text = "Video Device : None"
-            mnuVidResolutionComboBox.Text = "Video Resolution : " + (intHorizontalResolution).ToString + " x " + (intVerticalResolution).ToString
+            mnuVidResolutionComboBox.Text = "Video Resolution : " + intHorizontalResolution.ToString + " x " + intVerticalResolution.ToString
             ToolStripCamera.Text = "None"
 
             ToolStripStatusLabel3.Text = intLaunchMissileStateMachineCounter.ToString
@@ -382,7 +381,7 @@ Public Class frmGotAMissile
 
             intTemp = (-intCameraFOV * intPixels) / intHorizontalResolution
 
-            ftnGotABotSendCommands(("transmit move " & intTemp & " degrees" & vbCrLf).ToString(), (Abs(intTemp) + 1.5) * 1000 / 3.0# + 1500)
+            ftnGotABotSendCommands("transmit move " & intTemp & " degrees" & vbCrLf, (Abs(intTemp) + 1.5) * 1000 / 3.0# + 1500)
             subWait(Abs(intTemp) * 1000 / 15.0# + 1500)
 
         Else
@@ -797,17 +796,11 @@ Public Class frmGotAMissile
     Sub subWait(intMillseconds As Integer)
         On Error Resume Next
 
-        Dim t As DateTime
-        Dim Toc As DateTime
-
-        t = Now
-        Toc = t.AddMilliseconds(intMillseconds)
+        Dim Toc As DateTime = Now.AddMilliseconds(intMillseconds)
 
         Do
             Application.DoEvents()
         Loop While (Now <= Toc)
-
-        Toc = Nothing
 
     End Sub
 
@@ -825,9 +818,9 @@ Public Class frmGotAMissile
 
                 Select Case e.KeyCode
                     Case Keys.Right
-                        ftnGotABotSendCommands(("transmit move " & -360 & " degrees" & vbCrLf).ToString(), 1500)
+                        ftnGotABotSendCommands("transmit move " & -360 & " degrees" & vbCrLf, 1500)
                     Case Keys.Left
-                        ftnGotABotSendCommands(("transmit move " & 360 & " degrees" & vbCrLf).ToString(), 1500)
+                        ftnGotABotSendCommands("transmit move " & 360 & " degrees" & vbCrLf, 1500)
                     Case Asc(" ")
                         ftnGotAMissileSlaveSendCommands("fire", 1000)
                 End Select

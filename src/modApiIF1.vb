@@ -94,7 +94,6 @@ Module modApiIF1
         Public Sub Main()
 
             Dim socketAPI1 As Socket
-            Dim byteReceiveBuffer(1023) As Byte
             Dim ipAddr As IPAddress
             Dim ipHostInfo As IPHostEntry = Dns.GetHostEntry(Dns.GetHostName())
 
@@ -105,8 +104,6 @@ Module modApiIF1
             ' Create listener starts here
             Dim ipLocalEndPoint As IPEndPoint = New IPEndPoint(ipAddr, 9150)
             socketAPI1 = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-
-            Dim OS As OperatingSystem = Environment.OSVersion
 
             If Socket.OSSupportsIPv6 Then
                 'Set the Protocol IPAddress to IPv6
@@ -194,7 +191,6 @@ Module modApiIF1
                 state = CType(ar.AsyncState, API1SocketClass)         ' responding to.
 
                 socketAPI1Worker = state.workSocket
-                iBytesRead = 0
                 iBytesRead = socketAPI1Worker.EndReceive(ar)
 
                 If (iBytesRead > 0) Then
@@ -227,11 +223,8 @@ Module modApiIF1
                             evntCommandDone.Reset()
                         End SyncLock
 
-                        Dim State2 As API1SocketClass = CType(ar.AsyncState, API1SocketClass)
-
                         state.sbReceivedData = New StringBuilder("")
-                        state = Nothing
-                        socketAPI1Worker.BeginReceive(State2.byteReceiveBuffer, 0, API1SocketClass.BufferSize, 0, New AsyncCallback(AddressOf ReadCallback), State2)
+                        socketAPI1Worker.BeginReceive(state.byteReceiveBuffer, 0, API1SocketClass.BufferSize, 0, New AsyncCallback(AddressOf ReadCallback), state)
 
                     Else
 

@@ -6,7 +6,6 @@ Public Module modSettings
     Public Sub SaveSettings(ByVal strFileName As String)
         On Error Resume Next
 
-        Dim ourSettings As LauncherSettings
         Dim ourInstance As New LauncherSettings()
 
         ourInstance.xml_sngTrackingSpeedFactor = sngTrackingSpeedFactor
@@ -24,8 +23,7 @@ Public Module modSettings
         ourInstance.xml_strLauncherDevice = strLauncherDevice
         ' Each value copied above becomes an XML element named after its property, so renaming a
         ' property changes the file format.
-        ourSettings = ourInstance
-        ourSettings.SaveSettingsXml(strFileName)
+        ourInstance.SaveSettingsXml(strFileName)
 
 
     End Sub

@@ -25,7 +25,7 @@ Partial Class frmTrackingAdjustment
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmTrackingAdjustment))
         Me.HScrollTrackingSpeed = New System.Windows.Forms.HScrollBar()
         Me.butOK = New System.Windows.Forms.Button()
-        Me.but = New System.Windows.Forms.Button()
+        Me.butCancel = New System.Windows.Forms.Button()
         Me.txtTrackingSpeedFactor = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
         '
@@ -47,14 +47,14 @@ Partial Class frmTrackingAdjustment
         Me.butOK.Text = "OK"
         Me.butOK.UseVisualStyleBackColor = True
         '
-        'but
+        'butCancel
         '
-        Me.but.Location = New System.Drawing.Point(202, 81)
-        Me.but.Name = "but"
-        Me.but.Size = New System.Drawing.Size(75, 23)
-        Me.but.TabIndex = 2
-        Me.but.Text = "Cancel"
-        Me.but.UseVisualStyleBackColor = True
+        Me.butCancel.Location = New System.Drawing.Point(202, 81)
+        Me.butCancel.Name = "butCancel"
+        Me.butCancel.Size = New System.Drawing.Size(75, 23)
+        Me.butCancel.TabIndex = 2
+        Me.butCancel.Text = "Cancel"
+        Me.butCancel.UseVisualStyleBackColor = True
         '
         'txtTrackingSpeedFactor
         '
@@ -70,7 +70,7 @@ Partial Class frmTrackingAdjustment
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(278, 116)
         Me.Controls.Add(Me.txtTrackingSpeedFactor)
-        Me.Controls.Add(Me.but)
+        Me.Controls.Add(Me.butCancel)
         Me.Controls.Add(Me.butOK)
         Me.Controls.Add(Me.HScrollTrackingSpeed)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -82,6 +82,6 @@ Partial Class frmTrackingAdjustment
     End Sub
     Friend WithEvents HScrollTrackingSpeed As System.Windows.Forms.HScrollBar
     Friend WithEvents butOK As System.Windows.Forms.Button
-    Friend WithEvents but As System.Windows.Forms.Button
+    Friend WithEvents butCancel As System.Windows.Forms.Button
     Friend WithEvents txtTrackingSpeedFactor As System.Windows.Forms.TextBox
 End Class

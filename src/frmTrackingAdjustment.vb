@@ -10,7 +10,7 @@ Public Class frmTrackingAdjustment
     'REM    frmTrackingSpeed_Load
     'REM    HScrollTrackingSpeed_Scroll
     'REM    butOK_Click
-    'REM    but_Click
+    'REM    butCancel_Click
     'REM
     'REM MODIFICATION HISTORY:
     'REM
@@ -105,10 +105,10 @@ Public Class frmTrackingAdjustment
 
     End Sub
 
-    Private Sub but_Click(sender As System.Object, e As System.EventArgs) Handles but.Click
+    Private Sub butCancel_Click(sender As System.Object, e As System.EventArgs) Handles butCancel.Click
         'REM **********************************************************
         'REM
-        'REM sub NAME: but_Click
+        'REM sub NAME: butCancel_Click
         'REM
         'REM PURPOSE: Discard the change
         'REM
@@ -118,7 +118,7 @@ Public Class frmTrackingAdjustment
         'REM
         'REM    O/P ARGUMENTS: none
         'REM
-        'REM FUNCTIONS: but choice retain starfup value - do not change config file value
+        'REM FUNCTIONS: Cancel choice retain startup value - do not change config file value
         'REM
         'REM MODIFICATION HISTORY:
         'REM

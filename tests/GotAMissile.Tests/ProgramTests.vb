@@ -136,7 +136,7 @@ Public Class ProgramTests
                 slide(80)
                 Assert.Equal(0.8!, sngTrackingSpeedFactor)
                 Assert.Equal("0.8", frmTrackingAdjustment.txtTrackingSpeedFactor.Text)
-                frmTrackingAdjustment.but.PerformClick()
+                frmTrackingAdjustment.butCancel.PerformClick()
                 Assert.Equal(start, sngTrackingSpeedFactor)
                 Assert.False(frmTrackingAdjustment.Visible)
                 slide(120)

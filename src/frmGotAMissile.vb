@@ -634,7 +634,7 @@ Public Class frmGotAMissile
 
     End Sub
 
-    Private Sub VidSelectComboBox1_Change(sender As Object, e As EventArgs) Handles mnuVidSelectComboBox.TextChanged
+    Private Sub mnuVidSelectComboBox_TextChanged(sender As Object, e As EventArgs) Handles mnuVidSelectComboBox.TextChanged
         On Error Resume Next
 
         If timerNextFrame.Enabled Then
@@ -647,7 +647,7 @@ Public Class frmGotAMissile
 
     End Sub
 
-    Private Sub mnuVidResolutionComboBox_Click(sender As Object, e As EventArgs) Handles mnuVidResolutionComboBox.TextChanged
+    Private Sub mnuVidResolutionComboBox_TextChanged(sender As Object, e As EventArgs) Handles mnuVidResolutionComboBox.TextChanged
         On Error Resume Next
 
         If timerNextFrame.Enabled Then

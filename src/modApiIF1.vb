@@ -32,7 +32,7 @@ Module modApiIF1
 
     ' REM *************************************************************************
     ' REM
-    ' REM  evntAPITimeOut
+    ' REM  boolTimeOut
     ' REM
     ' REM PURPOSE:
     ' REM

@@ -108,10 +108,10 @@ Public Module modSettings
         End Sub
         Public Shared Function LoadSettingsXml(ByVal path As String) As LauncherSettings
             On Error Resume Next
-            Dim writer As New Xml.Serialization.XmlSerializer(GetType(LauncherSettings))
+            Dim reader As New Xml.Serialization.XmlSerializer(GetType(LauncherSettings))
             ' FileMode.Open fails when the file is missing, and the function then returns Nothing.
             Using file As New IO.FileStream(path, IO.FileMode.Open)
-                Return CType(writer.Deserialize(file), LauncherSettings)
+                Return CType(reader.Deserialize(file), LauncherSettings)
             End Using
         End Function
 
